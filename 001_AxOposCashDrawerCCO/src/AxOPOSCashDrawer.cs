@@ -14,7 +14,7 @@ namespace AxOposCashDrawer_CCO
     /// </summary>
     [System.ComponentModel.DesignTimeVisible(true)]
     [System.Windows.Forms.AxHost.ClsidAttribute("{ccb90042-b81e-11d2-ab74-0040054c3719}")]
-    public class AxOPOSCashDrawer : System.Windows.Forms.AxHost
+    public partial class AxOPOSCashDrawer : System.Windows.Forms.AxHost
     {
         /// <summary>
         /// Null until AttachInterfaces succeeds. Every member checks it first.

@@ -9,7 +9,7 @@ namespace USBProConfigure
 	/// </summary>
 	public partial class TestWindow : Window
 	{
-		POS.Devices.OPOSCashDrawer mDevice;
+		OposCashDrawer_CCO.OPOSCashDrawer mDevice;
 		string mName;
 		bool eventHooked = false;
 
@@ -20,7 +20,7 @@ namespace USBProConfigure
 			// The drawer control object is created by its COM class id. This throws if it is not
 			// registered.
 			Type posType = Type.GetTypeFromCLSID(new Guid("CCB90042-B81E-11D2-AB74-0040054C3719"));
-			mDevice = (POS.Devices.OPOSCashDrawer)Activator.CreateInstance(posType);
+			mDevice = (OposCashDrawer_CCO.OPOSCashDrawer)Activator.CreateInstance(posType);
 			
 			InitializeComponent();
 
@@ -43,6 +43,36 @@ namespace USBProConfigure
 		void AddLog(string msg)
 		{
 			txtLog.Text += msg;
+		}
+
+		private void BtnOpen_Click(object sender, RoutedEventArgs e)
+		{
+			int ret = mDevice.Open(mName);
+
+			AddLog(string.Format("Open() = {0}\n", ret));
+
+			if (ret == 0)
+			{
+				// Reopening after a close must not hook the handler a second time.
+				if (!eventHooked)
+				{
+					mDevice.StatusUpdateEvent += MDevice_StatusUpdateEvent;
+					eventHooked = true;
+				}
+
+				BtnOpen.IsEnabled = false;
+
+				btnCloseDriver.IsEnabled = true;
+				BtnClaim.IsEnabled = true;
+				btnProperties.IsEnabled = true;
+				cbxDeviceEnabled.IsEnabled = true;
+			}
+		}
+
+		private void Window_Closing(object sender, System.ComponentModel.CancelEventArgs e)
+		{
+			// Closes the device so no claim is left held.
+			mDevice.Close();
 		}
 
 		private void btnCloseDriver_Click(object sender, RoutedEventArgs e)
