@@ -151,7 +151,7 @@ Public Class Form1
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         Dim boValue As Boolean
         Dim intValue As Integer
-        Dim StateValue As Integer = 4 ' OPOS_S_ERROR unless read from an enabled device
+        Dim StateValue As Integer = 4 ' OPOS_S_ERROR until read from the device
         Dim myString As String
         Dim TimeOfDay As String
         Dim TimeStampText As String
@@ -176,12 +176,14 @@ Public Class Form1
         myString &= CRLF
         TextBox2.Text &= myString
 
-        boValue = CBool(m_CashDrawer.CapPowerReporting)
-        Select Case boValue
+        intValue = m_CashDrawer.CapPowerReporting
+        Select Case intValue
             Case 0
                 myString = "CapPowerReporting = OPOS_PR_NONE"
             Case 1
                 myString = "CapPowerReporting = OPOS_PR_STANDARD"
+            Case 2
+                myString = "CapPowerReporting = OPOS_PR_ADVANCED"
         End Select
         myString &= CRLF
         TextBox2.Text &= myString
@@ -263,16 +265,18 @@ Public Class Form1
                     boValue = m_CashDrawer.DrawerOpened
                     If CInt(m_CashDrawer.ResultCode) <> 0 Then
                         ProcessOPOSError("DrawerOpened Property", -1)
+                        myString = "DrawerOpened = Unknown"
                     ElseIf boValue = False Then
                         myString = "DrawerOpened = False"
                     ElseIf boValue = True Then
                         myString = "DrawerOpened = True"
                     End If
-                Case 4 ' OPOS_S_ERROR
+                Case Else ' OPOS_S_BUSY or OPOS_S_ERROR
                     myString = "DrawerOpened = Unknown"
             End Select
         Else
             ' device not enabled, report the drawer as closed
+            StateValue = m_CashDrawer.CtlState
             myString = "DrawerOpened = False"
         End If
         myString &= CRLF
@@ -447,17 +451,22 @@ Public Class Form1
             ProcessOPOSError("ReleaseDevice Method", ReturnValue)
             Exit Sub
         End If
-        Claimed = False
+        ' Release also disables the device. DeviceEnabled is cleared first, so unchecking CheckBox1
+        ' does not touch the device.
+        Claimed = False : DeviceEnabled = False : CheckBox1.Checked = False
         UpdateState(3)
     End Sub
 
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
+        ' CheckBox2 is unchecked while the device is still open, as its CheckedChanged event sets
+        ' FreezeEvents on the device.
+        CheckBox2.Checked = False
         ReturnValue = m_CashDrawer.Close
         ' DeviceEnabled is cleared before CheckBox1 is unchecked, so the CheckedChanged event this
         ' raises skips setting DeviceEnabled on a device that is already closed. The local state
         ' is reset whether or not Close succeeds.
         Claimed = False : DeviceEnabled = False
-        CheckBox1.Checked = False : CheckBox2.Checked = False
+        CheckBox1.Checked = False
         TextBox2.Text = ""
         UpdateState(1)
     End Sub
@@ -649,7 +658,7 @@ Public Class Form1
         BaseKey = "DeviceName"
         For Index = 0 To NumberOfKeys - 1
             Key = Registry.LocalMachine.OpenSubKey("SOFTWARE\\OLEforRetail\\ServiceOPOS\\CashDrawer\\" & KeyList(Index))
-            RegName = CStr(Key.GetValue(BaseKey))
+            RegName = CStr(Key.GetValue(BaseKey, ""))
             ' The second substring is contained in the first, so the first test is what rules out
             ' the longer-named devices. When several keys match, the last one enumerated stays in
             ' TextBox1.

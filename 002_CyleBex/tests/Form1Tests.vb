@@ -75,6 +75,7 @@ Public Class Form1Tests
         Register("LiteDrawer", "RENLAVIO Cashdrawer USBProLite")
         Register("ProDrawer", "RENLAVIO Cashdrawer USBPro")
         Register("OtherDrawer", "Another Drawer")
+        Registry.LocalMachine.CreateSubKey(CashDrawerKey & "\UnnamedDrawer").Close()
         Start()
         Assert.Equal("prodrawer", Form.TextBox1.Text.ToLowerInvariant())
         Assert.Equal({"Button1", "Button11"}, EnabledControls())

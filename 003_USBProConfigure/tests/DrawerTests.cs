@@ -74,6 +74,12 @@ public class DrawerTests
         Drawer only = Assert.Single(Drawer.GetDrawers());
         Assert.Equal("prodrawer", only.Name.ToLowerInvariant());
         Assert.Equal("5", only.COMPort);
+
+        using (RegistryKey noPort = Registry.LocalMachine.CreateSubKey(CashDrawerKey + @"\NoPortDrawer"))
+        {
+            noPort.SetValue("", "APGUSBPro.OPOS.Cashdrawer.so");
+        }
+        Assert.Null(Drawer.GetDrawers().Single(d => d.Name.ToLowerInvariant() == "noportdrawer").COMPort);
     }
 
     [Fact]

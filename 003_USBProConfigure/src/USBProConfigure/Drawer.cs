@@ -68,8 +68,8 @@ namespace USBProConfigure
 			if (key != null)
 			{
 				COMPort = key.GetValue(RegName_COMPort) as string;
-				// This throws if the key exists but has no Port value.
-				COMPort = COMPort.Trim();
+				// A key without a Port value leaves COMPort null too.
+				COMPort = COMPort?.Trim();
 
 				LogLocation = key.GetValue(RegName_LogPath) as string;
 				// Whether logging is on is shown by which value exists. LogPath means enabled, and
@@ -84,6 +84,8 @@ namespace USBProConfigure
 				{
 					LogEnabled = true;
 				}
+
+				key.Close();
 			}
 		}
 
@@ -120,6 +122,8 @@ namespace USBProConfigure
 
 				key.DeleteValue(RegName_LogPath, false);
 			}
+
+			key.Close();
 		}
 
 		public static void Delete(string Name)
@@ -127,6 +131,7 @@ namespace USBProConfigure
 			RegistryKey rootKey = Registry.LocalMachine.CreateSubKey(RegKey_CashDrawerServiceObjects, true);
 
 			rootKey.DeleteSubKeyTree(Name, false);
+			rootKey.Close();
 		}
 
 		public static IEnumerable<Drawer> GetDrawers()
@@ -136,7 +141,9 @@ namespace USBProConfigure
 			foreach (string drawerName in key.GetSubKeyNames())
 			{
 				// Subkeys without a default value are skipped.
-				string value = key.OpenSubKey(drawerName ?? "").GetValue("") as string;
+				RegistryKey drawerKey = key.OpenSubKey(drawerName ?? "");
+				string value = drawerKey.GetValue("") as string;
+				drawerKey.Close();
 				if (value != null)
 				{
 					// "USBProLite" also contains "USBPro", so it has to be excluded on its own.
@@ -147,6 +154,7 @@ namespace USBProConfigure
 					}
 				}
 			}
+			key.Close();
 
 			return drawers.AsEnumerable();
 		}

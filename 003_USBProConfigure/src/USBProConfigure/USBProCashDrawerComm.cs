@@ -118,9 +118,9 @@ namespace USBProConfigure
 			//  present and non-present virtual serial ports.
 			try
 			{
-				ManagementObjectSearcher searcher = new ManagementObjectSearcher("root\\WMI", "SELECT * FROM MSSerial_PortName");
-
-				foreach (ManagementObject queryObj in searcher.Get())
+				using (ManagementObjectSearcher searcher = new ManagementObjectSearcher("root\\WMI", "SELECT * FROM MSSerial_PortName"))
+				using (ManagementObjectCollection ports = searcher.Get())
+				foreach (ManagementObject queryObj in ports)
 				{
 					// Inactive ports are skipped, so only present ports are probed.
 					Boolean active = (System.Boolean)queryObj["Active"];  //  Active ports only
