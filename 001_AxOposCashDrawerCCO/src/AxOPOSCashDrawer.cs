@@ -571,8 +571,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("SOProcessID", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.SOProcessID();
-            return returnValue;
+            return this.ocx.SOProcessID();
         }
 
         public virtual int CheckHealth(int level)
@@ -581,8 +580,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("CheckHealth", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.CheckHealth(level);
-            return returnValue;
+            return this.ocx.CheckHealth(level);
         }
 
         /// <summary>
@@ -595,8 +593,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("ClaimDevice", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.ClaimDevice(timeout);
-            return returnValue;
+            return this.ocx.ClaimDevice(timeout);
         }
 
         /// <summary>
@@ -609,8 +606,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("Close", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.Close();
-            return returnValue;
+            return this.ocx.Close();
         }
 
         /// <summary>
@@ -623,8 +619,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("DirectIO", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.DirectIO(command, ref pData, ref pString);
-            return returnValue;
+            return this.ocx.DirectIO(command, ref pData, ref pString);
         }
 
         public virtual int Open(string deviceName)
@@ -633,8 +628,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("Open", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.Open(deviceName);
-            return returnValue;
+            return this.ocx.Open(deviceName);
         }
 
         public virtual int ReleaseDevice()
@@ -643,8 +637,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("ReleaseDevice", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.ReleaseDevice();
-            return returnValue;
+            return this.ocx.ReleaseDevice();
         }
 
         public virtual int OpenDrawer()
@@ -653,8 +646,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("OpenDrawer", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.OpenDrawer();
-            return returnValue;
+            return this.ocx.OpenDrawer();
         }
 
         /// <summary>
@@ -667,8 +659,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("WaitForDrawerClose", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.WaitForDrawerClose(beepTimeout, beepFrequency, beepDuration, beepDelay);
-            return returnValue;
+            return this.ocx.WaitForDrawerClose(beepTimeout, beepFrequency, beepDuration, beepDelay);
         }
 
         public virtual int ResetStatistics(string statisticsBuffer)
@@ -677,8 +668,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("ResetStatistics", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.ResetStatistics(statisticsBuffer);
-            return returnValue;
+            return this.ocx.ResetStatistics(statisticsBuffer);
         }
 
         /// <summary>
@@ -690,8 +680,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("RetrieveStatistics", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.RetrieveStatistics(ref pStatisticsBuffer);
-            return returnValue;
+            return this.ocx.RetrieveStatistics(ref pStatisticsBuffer);
         }
 
         public virtual int UpdateStatistics(string statisticsBuffer)
@@ -700,8 +689,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("UpdateStatistics", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.UpdateStatistics(statisticsBuffer);
-            return returnValue;
+            return this.ocx.UpdateStatistics(statisticsBuffer);
         }
 
         /// <summary>
@@ -714,8 +702,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("CompareFirmwareVersion", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.CompareFirmwareVersion(firmwareFileName, out pResult);
-            return returnValue;
+            return this.ocx.CompareFirmwareVersion(firmwareFileName, out pResult);
         }
 
         public virtual int UpdateFirmware(string firmwareFileName)
@@ -724,8 +711,7 @@ namespace AxOposCashDrawer_CCO
             {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("UpdateFirmware", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int returnValue = this.ocx.UpdateFirmware(firmwareFileName);
-            return returnValue;
+            return this.ocx.UpdateFirmware(firmwareFileName);
         }
 
         /// <summary>
