@@ -47,7 +47,7 @@ Public Class Form1
         ' Success is judged by the control's ResultCode. ReturnValue is only shown in the error
         ' message.
         ResultCode = m_CashDrawer.ResultCode
-        If CInt(ResultCode) <> 0 Then
+        If ResultCode <> 0 Then
             ProcessOPOSError("Open Method", ReturnValue)
             Exit Sub
         End If
@@ -61,7 +61,7 @@ Public Class Form1
         ' Waits up to 1000 ms for another holder to release the device before the claim fails.
         ReturnValue = m_CashDrawer.ClaimDevice(1000)
         ResultCode = m_CashDrawer.ResultCode
-        If CInt(ResultCode) <> 0 Then
+        If ResultCode <> 0 Then
             ProcessOPOSError("ClaimDevice Method", ReturnValue)
             Exit Sub
         End If
@@ -73,7 +73,7 @@ Public Class Form1
         If CheckBox1.Checked Then
             m_CashDrawer.DeviceEnabled = True
             ResultCode = m_CashDrawer.ResultCode
-            If CInt(ResultCode) <> 0 Then
+            If ResultCode <> 0 Then
                 ' Unchecking here re-enters CheckBox1_CheckedChanged. On this enable path
                 ' DeviceEnabled is still False, so the re-entry takes the else branch and does
                 ' nothing.
@@ -89,7 +89,7 @@ Public Class Form1
             If DeviceEnabled Then
                 m_CashDrawer.DeviceEnabled = False
                 ResultCode = m_CashDrawer.ResultCode
-                If CInt(ResultCode) <> 0 Then
+                If ResultCode <> 0 Then
                     CheckBox1.Checked = False : DeviceEnabled = False
                     ProcessOPOSError("Set DeviceEnabled(False) Property", -1)
                     Exit Sub
@@ -103,28 +103,27 @@ Public Class Form1
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         ReturnValue = m_CashDrawer.OpenDrawer
         ResultCode = m_CashDrawer.ResultCode
-        If CInt(ResultCode) <> 0 Then
+        If ResultCode <> 0 Then
             ProcessOPOSError("OpenDrawer Method", ReturnValue)
         End If
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-        Dim OpenTimeOut As Integer
-        Dim AutoDelay As Integer
-        Dim EventTimeOut As Integer
-        Dim CloseTimeOut As Integer
+        Dim BeepTimeout As Integer
+        Dim BeepFrequency As Integer
+        Dim BeepDuration As Integer
+        Dim BeepDelay As Integer
 
-        OpenTimeOut = 2500
-        AutoDelay = 500
-        EventTimeOut = 100
-        CloseTimeOut = 1000
+        BeepTimeout = 2500
+        BeepFrequency = 500
+        BeepDuration = 100
+        BeepDelay = 1000
 
-        ' The arguments are, in order, beep timeout, beep frequency, beep duration and beep delay.
         ' With these values the drawer beeps at 500 Hz once it has stayed open 2500 ms, with 100
         ' ms tones 1000 ms apart. The call does not return until the drawer is closed.
-        ReturnValue = m_CashDrawer.WaitForDrawerClose(OpenTimeOut, AutoDelay, EventTimeOut, CloseTimeOut)
+        ReturnValue = m_CashDrawer.WaitForDrawerClose(BeepTimeout, BeepFrequency, BeepDuration, BeepDelay)
         ResultCode = m_CashDrawer.ResultCode
-        If CInt(ResultCode) <> 0 Then
+        If ResultCode <> 0 Then
             ProcessOPOSError("WaitForDrawerClose Method", ReturnValue)
             Exit Sub
         End If
@@ -142,7 +141,7 @@ Public Class Form1
 
         ReturnValue = m_CashDrawer.DirectIO(Command, Data, Obj)
         ResultCode = m_CashDrawer.ResultCode
-        If CInt(ResultCode) <> 0 Then
+        If ResultCode <> 0 Then
             ProcessOPOSError("DirectIO Method", ReturnValue)
         End If
 
@@ -155,12 +154,11 @@ Public Class Form1
         Dim myString As String
         Dim TimeOfDay As String
         Dim TimeStampText As String
-        Dim CookedText As String
-        boValue = True
+        Dim PreviousText As String
         TimeOfDay = Format(Now(), "HH:mm:ss") ' Formatted time
         TimeStampText = "Time stamp [ " & TimeOfDay & " ]"
         ' The earlier log is kept and appended below, so the newest block is always on top.
-        CookedText = TextBox2.Text
+        PreviousText = TextBox2.Text
 
         myString = "OPOS Properties - " & TimeStampText
         TextBox2.Text = myString
@@ -263,7 +261,7 @@ Public Class Form1
             Select Case StateValue
                 Case 2 ' OPOS_S_IDLE
                     boValue = m_CashDrawer.DrawerOpened
-                    If CInt(m_CashDrawer.ResultCode) <> 0 Then
+                    If m_CashDrawer.ResultCode <> 0 Then
                         ProcessOPOSError("DrawerOpened Property", -1)
                         myString = "DrawerOpened = Unknown"
                     ElseIf boValue = False Then
@@ -362,7 +360,7 @@ Public Class Form1
 
         TextBox2.Text &= CRLF
         TextBox2.Text &= CRLF
-        TextBox2.Text &= CookedText
+        TextBox2.Text &= PreviousText
 
         ' resolve expanding textbox issue
         TextBox2.ScrollBars = ScrollBars.Vertical
@@ -382,13 +380,13 @@ Public Class Form1
 
         ReturnValue = m_CashDrawer.RetrieveStatistics(Statistics)
         ResultCode = m_CashDrawer.ResultCode
-        If CInt(ResultCode) <> 0 Then
+        If ResultCode <> 0 Then
             ProcessOPOSError("RetrieveStatistics Method", ReturnValue)
             Exit Sub
         End If
 
         ' delete file if exists
-        If CBool(Dir(StatFile) <> "") Then Kill(StatFile)
+        If Dir(StatFile) <> "" Then Kill(StatFile)
         ' save file
         FileOpen(1, StatFile, OpenMode.Binary, OpenAccess.Write) : FilePut(1, Statistics) : FileClose(1)
         ' show the xml statistics data
@@ -397,21 +395,21 @@ Public Class Form1
     End Sub
 
     Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
-        Dim CookedText As String
+        Dim PreviousText As String
         Dim myString As String
         ReturnValue = m_CashDrawer.CheckHealth(1)
         ResultCode = m_CashDrawer.ResultCode
-        If CInt(ResultCode) <> 0 Then
+        If ResultCode <> 0 Then
             ProcessOPOSError("CheckHealth Method", ReturnValue)
             Exit Sub
         End If
 
-        CookedText = TextBox2.Text
+        PreviousText = TextBox2.Text
         myString = "CheckHealth = " & m_CashDrawer.CheckHealthText
         TextBox2.Text = myString
         TextBox2.Text &= CRLF
         TextBox2.Text &= CRLF
-        TextBox2.Text &= CookedText
+        TextBox2.Text &= PreviousText
 
         TextCount += 1
         ' After seven entries the log gets a vertical scroll bar. Button11 resets the count and
@@ -428,7 +426,7 @@ Public Class Form1
         If CheckBox2.Checked Then
             m_CashDrawer.FreezeEvents = True
             ResultCode = m_CashDrawer.ResultCode
-            If CInt(ResultCode) <> 0 Then
+            If ResultCode <> 0 Then
                 CheckBox2.Checked = False
                 ProcessOPOSError("Set FreezeEvents(True) Property", -1)
                 Exit Sub
@@ -436,7 +434,7 @@ Public Class Form1
         Else
             m_CashDrawer.FreezeEvents = False
             ResultCode = m_CashDrawer.ResultCode
-            If CInt(ResultCode) <> 0 Then
+            If ResultCode <> 0 Then
                 CheckBox2.Checked = False
                 ProcessOPOSError("Set FreezeEvents(False) Property", -1)
                 Exit Sub
@@ -447,7 +445,7 @@ Public Class Form1
     Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         ReturnValue = m_CashDrawer.ReleaseDevice
         ResultCode = m_CashDrawer.ResultCode
-        If CInt(ResultCode) <> 0 Then
+        If ResultCode <> 0 Then
             ProcessOPOSError("ReleaseDevice Method", ReturnValue)
             Exit Sub
         End If
@@ -485,11 +483,11 @@ Public Class Form1
     Private Sub ProcessDeviceState(ByVal State As Integer)
         Dim TimeOfDay As String
         Dim TimeStampText As String
-        Dim CookedText As String
+        Dim PreviousText As String
 
         TimeOfDay = Format(Now(), "HH:mm:ss") ' Formatted time
         TimeStampText = "Time stamp [ " & TimeOfDay & " ]"
-        CookedText = TextBox2.Text
+        PreviousText = TextBox2.Text
 
         Dim myString As String
         myString = "Status Update Event: Drawer State - " & TimeStampText
@@ -506,7 +504,7 @@ Public Class Form1
 
         TextBox2.Text &= CRLF
         TextBox2.Text &= CRLF
-        TextBox2.Text &= CookedText
+        TextBox2.Text &= PreviousText
 
         TextCount += 1
         If TextCount > 6 Then
@@ -523,11 +521,11 @@ Public Class Form1
     Private Sub ProcessDrawerStatus(ByVal Status As Integer)
         Dim TimeOfDay As String
         Dim TimeStampText As String
-        Dim CookedText As String
+        Dim PreviousText As String
 
         TimeOfDay = Format(Now(), "HH:mm:ss") ' Formatted time
         TimeStampText = "Time stamp [ " & TimeOfDay & " ]"
-        CookedText = TextBox2.Text
+        PreviousText = TextBox2.Text
 
         Dim myString As String
         myString = "Status Update Event: Drawer Status - " & TimeStampText
@@ -544,7 +542,7 @@ Public Class Form1
 
         TextBox2.Text &= CRLF
         TextBox2.Text &= CRLF
-        TextBox2.Text &= CookedText
+        TextBox2.Text &= PreviousText
 
         TextCount += 1
         If TextCount > 6 Then
@@ -560,11 +558,11 @@ Public Class Form1
     Private Sub m_CashDrawer_DirectIOEvent(ByVal sender As Object, ByVal e As AxOposCashDrawer_CCO._IOPOSCashDrawerEvents_DirectIOEventEvent) Handles m_CashDrawer.DirectIOEvent
         Dim TimeOfDay As String
         Dim TimeStampText As String
-        Dim CookedText As String
+        Dim PreviousText As String
 
         TimeOfDay = Format(Now(), "HH:mm:ss") ' Formatted time
         TimeStampText = "Time stamp [ " & TimeOfDay & " ]"
-        CookedText = TextBox2.Text
+        PreviousText = TextBox2.Text
 
         Dim myString As String
         myString = "Direct IO Event - " & TimeStampText
@@ -576,7 +574,7 @@ Public Class Form1
 
         TextBox2.Text &= CRLF
         TextBox2.Text &= CRLF
-        TextBox2.Text &= CookedText
+        TextBox2.Text &= PreviousText
 
         TextCount += 1
         If TextCount > 6 Then
@@ -680,10 +678,9 @@ Public Class Form1
     Private Function RetrieveRegistrySubKeys(ByRef KeyList() As String) As Integer
         Dim BaseKey As RegistryKey
         Dim SubKeys() As String
-        Dim IntValue As Integer
-        Dim MySubKey As String
+        Dim KeyCount As Integer
 
-        IntValue = 0
+        KeyCount = 0
         BaseKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\\OLEforRetail\\ServiceOPOS\\CashDrawer")
         ' A missing CashDrawer key means no registered drawers. Returning 0 makes AssignDevices
         ' report none.
@@ -694,17 +691,16 @@ Public Class Form1
         SubKeys = BaseKey.GetSubKeyNames()
 
         For Each RegItem As String In SubKeys
-            MySubKey = RegItem
-            KeyList(IntValue) = MySubKey
-            IntValue += 1
+            KeyList(KeyCount) = RegItem
+            KeyCount += 1
             ' Stops after 128 names so the caller's array is not overrun.
-            If IntValue > 127 Then
+            If KeyCount > 127 Then
                 Exit For
             End If
         Next
 
         BaseKey.Close()
-        RetrieveRegistrySubKeys = IntValue
+        RetrieveRegistrySubKeys = KeyCount
     End Function
 
     ''' <summary>
