@@ -73,14 +73,13 @@ namespace USBProConfigure
 
 		private void txtLogPath_MouseDoubleClick(object sender, MouseButtonEventArgs e)
 		{
-			System.Windows.Forms.FolderBrowserDialog Logger = new System.Windows.Forms.FolderBrowserDialog();
-			Logger = new System.Windows.Forms.FolderBrowserDialog();
-			Logger.Description = "Select Folder to save Diagnostic Logs";
-			Logger.SelectedPath = txtLogPath.Text;
+			System.Windows.Forms.FolderBrowserDialog logFolderDialog = new System.Windows.Forms.FolderBrowserDialog();
+			logFolderDialog.Description = "Select Folder to save Diagnostic Logs";
+			logFolderDialog.SelectedPath = txtLogPath.Text;
 
-			if (Logger.ShowDialog() == System.Windows.Forms.DialogResult.OK)
+			if (logFolderDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK)
 			{
-				txtLogPath.Text = Logger.SelectedPath;
+				txtLogPath.Text = logFolderDialog.SelectedPath;
 			}
 		}
 	}

@@ -77,9 +77,7 @@ namespace USBProConfigure
 
 		private void btnCloseDriver_Click(object sender, RoutedEventArgs e)
 		{
-			int ret = 0;
-
-			ret = mDevice.Close();
+			int ret = mDevice.Close();
 			
 			AddLog(string.Format("Driver Close, result={0}\n", ret));
 			

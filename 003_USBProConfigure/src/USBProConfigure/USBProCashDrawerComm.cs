@@ -80,7 +80,6 @@ namespace USBProConfigure
 		internal static List<string> FindPossibleHidDrawers()
 		{
 			IEnumerable<HidDevice> HidDevices = DeviceList.Local.GetHidDevices(USB_VID_RENLAVIO, USB_PID_Cashdrawer);
-			int numFound = 0;
 			List<string> serialNums = new List<string>();
 
 			foreach (HidDevice device in HidDevices)
@@ -92,8 +91,6 @@ namespace USBProConfigure
 				string serialNumDecimal = byte.Parse(serialNumHex, System.Globalization.NumberStyles.HexNumber).ToString();
 
 				serialNums.Add(serialNumDecimal);
-
-				numFound++;
 			}
 
 			// The sort is by string, so "10" comes before "9".
