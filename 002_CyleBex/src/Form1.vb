@@ -150,7 +150,7 @@ Public Class Form1
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         Dim boValue As Boolean
         Dim intValue As Integer
-        Dim StateValue As Integer = 4 ' OPOS_S_ERROR until read from the device
+        Dim StateValue As Integer
         Dim myString As String
         Dim TimeOfDay As String
         Dim TimeStampText As String
@@ -256,8 +256,8 @@ Public Class Form1
         myString &= CRLF
         TextBox2.Text &= myString
 
+        StateValue = m_CashDrawer.CtlState
         If DeviceEnabled Then ' drawer state is only read while the device is enabled
-            StateValue = m_CashDrawer.CtlState
             Select Case StateValue
                 Case 2 ' OPOS_S_IDLE
                     boValue = m_CashDrawer.DrawerOpened
@@ -274,7 +274,6 @@ Public Class Form1
             End Select
         Else
             ' device not enabled, report the drawer as closed
-            StateValue = m_CashDrawer.CtlState
             myString = "DrawerOpened = False"
         End If
         myString &= CRLF
